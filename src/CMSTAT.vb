@@ -26,6 +26,11 @@ Friend Module CMSTAT
     Public Sav_AP_CTRL_CLS As String
     Public FontTable(5, 5) As String
 
+    ' Return codes of the database reads (GetMEISYOMS): 0 is success, any other is a failure.
+    Public Const DB_NORMAL As Integer = 0
+    Public Const DB_EOF As Integer = 1
+    Public Const DB_ERR As Integer = 9
+
     Private Const EM_LIMITTEXT As Integer = &HC5
     Private Declare Function SendMessage Lib "user32.dll" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
 	

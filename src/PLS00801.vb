@@ -116,6 +116,33 @@ Friend Class PLS00801
         PLS00801_Cmp = New Comp()
 	End Sub
 	
+	''' <summary>
+	''' Loads the captions of the form, Can and the three column headers from PLS00801.txt, as
+	''' SetAtr_DelChgReason does for frmDelChgReason; a font changes only where the entry names one.
+	''' </summary>
+	Private Sub SetAtr_PLS00801()
+		Dim stWORK As String = ""
+		Dim FontName As String = ""
+		Dim FontSize As Short
+		Dim FontBold As Short
+		Dim FileName As String = "PLS00801.txt"
+
+		For Each Ctl As System.Windows.Forms.Control In New System.Windows.Forms.Control() {Me, Can}
+			GET_DSPSTR.GETDSPSTR(Ctl.Name, stWORK, FontName, FontSize, FontBold, FileName)
+			Ctl.Text = stWORK
+			If Len(FontName) > 0 Then
+				Ctl.Font = VB6.FontChangeName(Ctl.Font, FontName)
+				Ctl.Font = VB6.FontChangeSize(Ctl.Font, FontSize)
+			End If
+		Next
+		GET_DSPSTR.GETDSPSTR("C_NAME_CD", stWORK, FontName, FontSize, FontBold, FileName)
+		C_NAME_CD.Text = stWORK
+		GET_DSPSTR.GETDSPSTR("C_NAME_DESC", stWORK, FontName, FontSize, FontBold, FileName)
+		C_NAME_DESC.Text = stWORK
+		GET_DSPSTR.GETDSPSTR("C_NAME_KANA", stWORK, FontName, FontSize, FontBold, FileName)
+		C_NAME_KANA.Text = stWORK
+	End Sub
+	
 	Private Sub Meisai_ColumnClick(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.ColumnClickEventArgs) Handles Meisai.ColumnClick
 		
         'ソートパターンの入れ替え

@@ -63,6 +63,7 @@ Public Class UchkExt00
 
 		'P1
 		If CallingPoint = "P1" And outCode = "0000" Then
+			PutPrintAudit(inOraDataBase, inUser, inFacCd, inPgId, RetCode)
 		End If
 
 		'「戻る」
