@@ -1,4 +1,4 @@
-Imports System.Linq
+
 Imports System.Reflection
 Imports MySqlConnector
 Imports OracleInProcServer

@@ -19,12 +19,12 @@ Public Class StartupCheckTests
     Public Sub FacilityChangeMovesProcessRowsAndPasses()
         Dim Session As Object = Nothing, Database As Object = Nothing
         Host.Open(Session, Database)
-        Check("TANAKA", "F03", "mstcust", "FC", Session, Database)
-        Assert.Equal({"0000", "", "MSTCUST", "MSTCUST"}, {Code, Msg, SakiPGID, SakiPGNM})
-        Assert.Equal("F03", Host.Rows("SELECT I_FAC_CD FROM T_PROCESS_CTL_MS WHERE I_USER_ID = @p0 AND I_EXE_NAME = @p1", "TANAKA", "MSTCUST")(0)(0))
-        ' The row stored with .EXE matches too, and a second call on the same database works.
-        Check("TANAKA", "F03", "MSTITEM", "SG", Session, Database)
-        Assert.Equal({"0000", "MSTITEM", "MSTITEM.EXE"}, {Code, SakiPGID, SakiPGNM})
+        Check("SMITH", "F03", "mstcust", "FC", Session, Database)
+        Assert.Equal({"0000", "", "MSTCUST", "MSTCUST.EXE"}, {Code, Msg, SakiPGID, SakiPGNM})
+        Assert.Equal("F03", Host.Rows("SELECT I_FAC_CD FROM T_PROCESS_CTL_MS WHERE I_USER_ID = @p0 AND I_EXE_NAME = @p1", "SMITH", "MSTCUST.EXE")(0)(0))
+        ' A row stored without .EXE matches too, and a second call on the same database works.
+        Check("TANAKA", "F03", "MSTCUST", "ST", Session, Database)
+        Assert.Equal({"0000", "MSTCUST", "MSTCUST"}, {Code, SakiPGID, SakiPGNM})
     End Sub
 
     <Fact>
