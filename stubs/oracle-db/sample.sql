@@ -1,12 +1,16 @@
--- Sample rows for the example host and the tests (not the host's data).
+-- Stand-in data for the host's database: sample rows for the example host and the tests.
+-- db.sh loads it in sql_mode ORACLE after the schema and uchk00.sql.
 
 INSERT INTO T_PERSON_MS VALUES ('P001', '田中 太郎');
 INSERT INTO T_PERSON_MS VALUES ('P002', 'John Smith');
+INSERT INTO T_PERSON_MS VALUES ('P003', '王 偉');
 
 -- GUEST's person has no T_PERSON_MS row; GUEST has no terminal either.
 INSERT INTO T_ID_CTRL_MS VALUES ('TANAKA', 'P001', 'JA');
 INSERT INTO T_ID_CTRL_MS VALUES ('SMITH', 'P002', 'US');
 INSERT INTO T_ID_CTRL_MS VALUES ('GUEST', 'P999', 'JA');
+-- No caption files ship for CN.
+INSERT INTO T_ID_CTRL_MS VALUES ('WANG', 'P003', 'CN');
 
 INSERT INTO T_TERM_MS VALUES (12, 'TANAKA');
 INSERT INTO T_TERM_MS VALUES (7, 'SMITH');

@@ -1,5 +1,6 @@
 -- Stand-in for the host database's own objects that UchkExt00 calls and that are not here:
--- TO_DATE, which MariaDB 10.11 lacks, and the startup-check package UCHK00.
+-- TO_DATE, which MariaDB 10.11 lacks, and the startup-check package UCHK00. db.sh loads it in
+-- sql_mode ORACLE.
 DELIMITER $$
 
 -- Oracle's TO_DATE for the formats the code uses (YYYY, MM, DD, HH24, MI, SS).

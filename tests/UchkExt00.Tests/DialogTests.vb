@@ -53,7 +53,7 @@ Public Class DialogTests
     <Fact>
     Public Sub OpensInTheUsersLanguage()
         Dim Captions As New List(Of String)
-        For Each User As String In {"TANAKA", "SMITH"}
+        For Each User As String In {"TANAKA", "SMITH", "WANG"}
             Host.Library(User)
             Host.ShowReason(Host.Upon("frmDelChgReason",
                 Sub(Dialog)
@@ -61,7 +61,7 @@ Public Class DialogTests
                     Dialog.Dispose()
                 End Sub))
         Next
-        Assert.Equal({"変更・削除理由入力", "詳細", "キャンセル", "I_REASON", "Reason for Change or Deletion", "Detail", "Cancel", "I_REASON"}, Captions)
+        Assert.Equal({"変更・削除理由入力", "詳細", "キャンセル", "I_REASON", "Reason for Change or Deletion", "Detail", "Cancel", "I_REASON", "", "", "", "I_REASON"}, Captions)
     End Sub
 
     <Fact>
