@@ -130,7 +130,7 @@ Namespace OracleInProcServer
             Next
             ' "A.x = B.y(+)" keeps the rows of A that have no B: "FROM (A) LEFT JOIN B ON A.x = B.y".
             Dim Join As Match = Regex.Match(SQL, "([\w.]+)\s*=\s*((\w+)\.\w+)\s*\(\+\)")
-            Do While Join.Success
+            If Join.Success Then
                 Dim Outer As String = Join.Groups(3).Value
                 Dim Condition As String = Join.Groups(1).Value & " = " & Join.Groups(2).Value
                 SQL = SQL.Remove(Join.Index, Join.Length).Insert(Join.Index, "1 = 1")
@@ -141,8 +141,7 @@ Namespace OracleInProcServer
                         Tables.Remove(OuterTable)
                         Return "from (" & String.Join(", ", Tables) & ") LEFT JOIN " & OuterTable & " ON " & Condition & " where"
                     End Function, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-                Join = Regex.Match(SQL, "([\w.]+)\s*=\s*((\w+)\.\w+)\s*\(\+\)")
-            Loop
+            End If
             Return SQL
         End Function
 
