@@ -266,9 +266,9 @@ Err_Renamed:
             Else
                 workTextLength = workText
             End If
-
-            CHK_MAXLength = workTextLength
         End If
+
+        CHK_MAXLength = workTextLength
 
         If cursolP >= 0 Then
             MaxLengthFlg = True
@@ -436,7 +436,7 @@ Err_Renamed:
         WkParaSch = Trim(ParaSch)
         WkParaChg = (Trim(ParaChg))
 
-        ParaStrlen = Len(Trim(ParaStrWk))
+        ParaStrlen = Len(ParaStrWk)
 
         SchLen = Len(Trim(WkParaSch))
 

@@ -94,6 +94,7 @@ Module FCMsgMS
 			Case "TH"
 				FileMsg = "LANG\" & SBFrmChgReason.User_Lang & "\Msg_TH.msg"
 			Case Else
+				FileMsg = "LANG\JA\Msg_JA.msg"
 		End Select
 
 		' The message file is read as UTF-16 from the LANG folder under the application directory,
@@ -116,6 +117,7 @@ Module FCMsgMS
 				Exit Do
 			End If
 		Loop 
+		FP.Close()
 		' A missing or whitespace-only text returns an empty string.
 		If Len(Trim(MsgComment)) Then
 			GetMsgFile = MsgComment

@@ -125,10 +125,12 @@ Public Class UchkExt00
 			' Driver error text, then a carriage return, then the server's last error text.
 			OutMsg = Err.Description & Chr(13) & OraSession.LastServerErrText()
 			CheckExecutable = 12
-			OraDataBase.Parameters.Remove("outVal")
-			OraDataBase.Parameters.Remove("outSakiFac")
-			OraDataBase.Parameters.Remove("outSakiPGID")
-			OraDataBase.Parameters.Remove("outSakiPGNM")
+			' Removing a parameter that was never added (outSakiFac) or is already gone raises an
+			' error, so each removal is tried alone and the rest still go.
+			Try : OraDataBase.Parameters.Remove("outVal") : Catch : End Try
+			Try : OraDataBase.Parameters.Remove("outSakiFac") : Catch : End Try
+			Try : OraDataBase.Parameters.Remove("outSakiPGID") : Catch : End Try
+			Try : OraDataBase.Parameters.Remove("outSakiPGNM") : Catch : End Try
 		End Try
 	End Function
 

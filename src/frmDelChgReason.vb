@@ -177,8 +177,8 @@ Public Class frmDelChgReason
 				I_REASON.Text = PLS008_KubunNo_O
 				D_REASON.Text = Mid(PLS008_KubunName_O, 1, 16)
 			Else
-				' When the list reports INV, the code typed before the list opened is kept instead
-				' of the chosen one.
+				' When the list reports INV, the division number passed to the list is put in the
+				' code box instead of the chosen code.
 				I_REASON.Text = DFPLS008.PLS008_KubunNo_I
 				D_REASON.Text = Mid(DFPLS008.PLS008_KubunName_O, 1, 16)
 			End If
@@ -418,8 +418,9 @@ ErrTrap_Exit:
 			OraDatabase.DbExecuteSQL(Pto_insert)
 			
 		Catch ex As Exception
-			' The error is shown but not passed on to the caller.
+			' The error is shown, and the nonzero result keeps the form open.
 			MsgBox(ex.Message, MsgBoxStyle.Critical)
+			PutReason = 8
 		End Try
 		
 	End Function

@@ -147,7 +147,7 @@ Namespace OracleInProcServer
 
     End Class
 
-    ''' <summary>The database's parameters, by name; removing a name that is not there does nothing.</summary>
+    ''' <summary>The database's parameters, by name; removing a name that is not there is an error.</summary>
     Public Class OraParameters
 
         Private ReadOnly m_Items As New Dictionary(Of String, OraParameter)(StringComparer.OrdinalIgnoreCase)
@@ -165,7 +165,7 @@ Namespace OracleInProcServer
         End Function
 
         Public Sub Remove(ByVal Name As String)
-            m_Items.Remove(Name)
+            If Not m_Items.Remove(Name) Then Throw New ArgumentException("No parameter named " & Name)
         End Sub
 
         Friend ReadOnly Property Names As IEnumerable(Of String)

@@ -152,6 +152,19 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub OkThatCannotWriteShowsTheErrorAndStaysOpen()
+        Host.Library("TANAKA")
+        Host.Execute("RENAME TABLE T_CHG_REASON_AUDIT TO T_CHG_REASON_AUDIT_AWAY")
+        Try
+            Host.ShowReason(Host.Upon("frmDelChgReason", Sub(Dialog) Dialog.Controls("I_REASON").Text = "003"),
+                            Click("frmDelChgReason", "cmdOK"), Host.Answer("OK", Seen), StillOpen())
+        Finally
+            Host.Execute("RENAME TABLE T_CHG_REASON_AUDIT_AWAY TO T_CHG_REASON_AUDIT")
+        End Try
+        Assert.Matches("(?i)T_CHG_REASON_AUDIT", Seen(0))
+    End Sub
+
+    <Fact>
     Public Sub OkRefusesABlankRequiredCode()
         Host.Library("TANAKA", "01")
         Host.ShowReason(Click("frmDelChgReason", "cmdOK"), Host.Answer("OK", Seen), StillOpen())
