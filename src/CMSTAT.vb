@@ -204,7 +204,7 @@ Err_Renamed:
 
         Dim Length As Integer
         Dim cursolP As Integer
-        Dim workTextLength As String
+        Dim limitedText As String
         Dim workLeft As Integer
 
         Dim workLen As Integer
@@ -223,11 +223,11 @@ Err_Renamed:
 
         cursolP = checkTextBox.SelectionStart
         Length = 0
-        workTextLength = ""
+        limitedText = ""
 
         ' MaxLength 0 is treated as no limit.
         If checkTextBox.MaxLength = 0 Then
-            workTextLength = workText
+            limitedText = workText
         Else
             ' The limit is checked in bytes of the system default encoding, not in characters, so
             ' a character may count as more than one.
@@ -237,17 +237,17 @@ Err_Renamed:
                 ' When the text is blank or the caret is at the start, only the last character is
                 ' dropped, whatever the byte excess.
                 If Len(Trim(workText)) = 0 Or cursolP = 0 Then
-                    workTextLength = Mid(workText, 1, workLen - 1)
+                    limitedText = Mid(workText, 1, workLen - 1)
                     cursolP = workLen - 1
                 ElseIf cursolP = workLen Then
                     ' Characters are removed leftwards from the caret until the byte excess is
                     ' used up. For example, with MaxLength 5 and "abcdefg" typed with the caret at
                     ' 7, 2 bytes are over, so "g" and "f" go, leaving "abcde" with the caret at 5.
                     workLeft = Length - checkTextBox.MaxLength
-                    workTextLength = workText
+                    limitedText = workText
                     Do While workLeft > 0
-                        middleText = Mid(workTextLength, cursolP, 1)
-                        workTextLength = Microsoft.VisualBasic.Left(workTextLength, cursolP - 1)
+                        middleText = Mid(limitedText, cursolP, 1)
+                        limitedText = Microsoft.VisualBasic.Left(limitedText, cursolP - 1)
                         workLeft = workLeft - LenB(middleText)
                         cursolP = cursolP - 1
                     Loop
@@ -255,26 +255,26 @@ Err_Renamed:
                     ' Same removal as above, but the text after the caret is kept, so the caret
                     ' character is cut out of the middle.
                     workLeft = Length - checkTextBox.MaxLength
-                    workTextLength = workText
+                    limitedText = workText
                     Do While workLeft > 0
-                        middleText = Mid(workTextLength, cursolP, 1)
-                        workTextLength = Left(workTextLength, cursolP - 1) & Mid(workTextLength, cursolP + 1, Len(workText))
+                        middleText = Mid(limitedText, cursolP, 1)
+                        limitedText = Left(limitedText, cursolP - 1) & Mid(limitedText, cursolP + 1, Len(workText))
                         workLeft = workLeft - LenB(middleText)
                         cursolP = cursolP - 1
                     Loop
                 End If
             Else
-                workTextLength = workText
+                limitedText = workText
             End If
         End If
 
-        CHK_MAXLength = workTextLength
+        CHK_MAXLength = limitedText
 
         If cursolP >= 0 Then
             MaxLengthFlg = True
             ' The flag must be raised around this assignment; lowering it before restoring the
             ' caret lets later edits be checked again.
-            checkTextBox.Text = workTextLength
+            checkTextBox.Text = limitedText
             MaxLengthFlg = False
             checkTextBox.SelectionStart = cursolP
         End If
@@ -283,12 +283,12 @@ Err_Renamed:
 	
 	'２バイトコードを２として数え、バイト長を返す
 	'V2.08 Upd
-    Public Function LenB(ByVal checkTextBox As String) As Integer
+    Public Function LenB(ByVal checkText As String) As Integer
         ' Get the encoding.
-        Dim unicode As System.Text.Encoding = System.Text.Encoding.Default
+        Dim DefaultEncoding As System.Text.Encoding = System.Text.Encoding.Default
 
         ' Count the bytes of the string in that encoding.
-        LenB = unicode.GetByteCount(checkTextBox)
+        LenB = DefaultEncoding.GetByteCount(checkText)
     End Function
 
     Public Sub MinTabIndexFocus(ByVal Frm1 As System.Windows.Forms.Form)

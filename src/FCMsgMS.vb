@@ -19,32 +19,32 @@ Module FCMsgMS
 	
 	Function GetMsgDesc(ByRef PRA_MsgCode As Single) As Object
 		
-		Dim FC_LngJapan As String
+		Dim FC_CharacterSet As String
 		Dim FC_LngCls As String
 		
 		' Unrecognized language codes read the Japanese rows ("00").
 		Select Case SBFrmChgReason.User_Lang
 			Case "JA"
 				FC_LngCls = "00"
-				FC_LngJapan = "JA16SJIS"
+				FC_CharacterSet = "JA16SJIS"
 			Case "US"
 				FC_LngCls = "01"
-				FC_LngJapan = "WE8MSWIN1252"
+				FC_CharacterSet = "WE8MSWIN1252"
 			Case "CN"
 				FC_LngCls = "02"
-				FC_LngJapan = "ZHS16GBK"
+				FC_CharacterSet = "ZHS16GBK"
 			Case "TW"
 				FC_LngCls = "03"
-				FC_LngJapan = "ZHT16MSWIN950"
+				FC_CharacterSet = "ZHT16MSWIN950"
 			Case "KO"
 				FC_LngCls = "04"
-				FC_LngJapan = "KO16MSWIN949"
+				FC_CharacterSet = "KO16MSWIN949"
 			Case "TH"
 				FC_LngCls = "05"
-				FC_LngJapan = "TH8TISASCII"
+				FC_CharacterSet = "TH8TISASCII"
 			Case Else
 				FC_LngCls = "00"
-				FC_LngJapan = "JA16SJIS"
+				FC_CharacterSet = "JA16SJIS"
 		End Select
 		
 		SBFrmChgReason.EmpQuery = "select * from T_MSG_MS "

@@ -49,12 +49,12 @@ Public Class frmDelChgReason
 	''' </summary>
 	Private Function GetUserLang(ByVal UserID As String) As String
 	
-		Dim errMsg As String
+		Dim Query As String
 		Dim Pro4Dynaset As Object
 
 		Try
-			errMsg = "select I_DISP_LANG from T_ID_CTRL_MS where I_USER_ID = '" & Replace(UserID, "'", "''") & "'"
-			Pro4Dynaset = OraDatabase.DbCreateDynaset(errMsg, 0)
+			Query = "select I_DISP_LANG from T_ID_CTRL_MS where I_USER_ID = '" & Replace(UserID, "'", "''") & "'"
+			Pro4Dynaset = OraDatabase.DbCreateDynaset(Query, 0)
 			
 			Pro4Dynaset.DbMoveFirst()
 			If Pro4Dynaset.EOF = True Then
@@ -205,7 +205,7 @@ Public Class frmDelChgReason
 	''' </summary>
 	Public Function CHK_Reason() As Integer
 	
-		Dim Lenmsg As String
+		Dim NameDesc As String
 		Dim WWK_Obj As Object
 		Dim Rtn As Integer
 		Dim RC As Integer
@@ -213,7 +213,7 @@ Public Class frmDelChgReason
 		'戻り値初期化
 		Rtn = 0
 
-		Call GetMEISYOMS("632", Trim(I_REASON.Text), Lenmsg, RC)
+		Call GetMEISYOMS("632", Trim(I_REASON.Text), NameDesc, RC)
 		If RC <> 0 Then
 			Rtn = 1
 			D_REASON.Text = " "
@@ -223,7 +223,7 @@ Public Class frmDelChgReason
 			Call Set_Cur(WWK_Obj)
 			I_REASON = WWK_Obj
 		Else
-			D_REASON.Text = Lenmsg
+			D_REASON.Text = NameDesc
 		End If
 		CHK_Reason = Rtn
 		
@@ -232,7 +232,7 @@ Public Class frmDelChgReason
 	Public Function GetMsgDesc(ByRef PRA_MsgCode As Single) As Object
 	
 		Dim I_LANGUAGE_CLS As String
-		Dim OraParameters As String
+		Dim CharacterSet As String
 		Dim lenb As Short
 		Dim X As Short
 		Dim i As Short
@@ -241,25 +241,25 @@ Public Class frmDelChgReason
 		Select Case User_Lang
 			Case "JA"
 				I_LANGUAGE_CLS = "00"
-				OraParameters = "JA16SJIS"
+				CharacterSet = "JA16SJIS"
 			Case "US"
 				I_LANGUAGE_CLS = "01"
-				OraParameters = "WE8MSWIN1252"
+				CharacterSet = "WE8MSWIN1252"
 			Case "CN"
 				I_LANGUAGE_CLS = "02"
-				OraParameters = "ZHS16GBK"
+				CharacterSet = "ZHS16GBK"
 			Case "TW"
 				I_LANGUAGE_CLS = "03"
-				OraParameters = "ZHT16MSWIN950"
+				CharacterSet = "ZHT16MSWIN950"
 			Case "KO"
 				I_LANGUAGE_CLS = "04"
-				OraParameters = "KO16MSWIN949"
+				CharacterSet = "KO16MSWIN949"
 			Case "TH"
 				I_LANGUAGE_CLS = "05"
-				OraParameters = "TH8TISASCII"
+				CharacterSet = "TH8TISASCII"
 			Case Else
 				I_LANGUAGE_CLS = "00"
-				OraParameters = "JA16SJIS"
+				CharacterSet = "JA16SJIS"
 		End Select
 
 		EmpQuery = "select * from T_MSG_MS "
