@@ -73,9 +73,6 @@ Friend Class PLS00801
 	
 	Private Sub PLS00801_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 		Dim KeyCode As Short = eventArgs.KeyCode
-		' Modifier bits sit above the key code: Shift gives 1, Ctrl 2 and Alt 4, so Ctrl+F9 gives
-		' 2.
-		Dim Shift As Short = eventArgs.KeyData \ &H10000
 		'== キー処理 ======================
 		Select Case KeyCode
 			' KeyPreview is on, so F9 works while the list has focus. It leaves PLS008_Select

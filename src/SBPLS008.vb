@@ -71,8 +71,6 @@ Module SBPLS008
 		Exit Sub
 		
 Err_PLS008_GetMeisyoms: 
-		Dim Err_Number As Integer
-		Err_Number = Err().Number
 		FCMsgMS.Set_VbErrMsg()
 		Err().Clear()
 		On Error GoTo 0
@@ -111,8 +109,6 @@ Err_PLS008_GetMeisyoms:
 		Exit Sub
 		
 Err_PLS008_GetKBNMS: 
-		Dim Err_Number As Integer
-		Err_Number = Err().Number
 		FCMsgMS.Set_VbErrMsg()
 		Err().Clear()
 		On Error GoTo 0

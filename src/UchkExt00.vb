@@ -282,8 +282,6 @@ Public Class UchkExt00
 		Dim txtSQL As String
 		Dim ODS As Object
 		Dim tmpLang As String
-		Dim langDir As String
-		langDir = VB6.GetPath()
 		txtSQL = "select I_NAT_LANG_CLS from T_COMPANY_CONDITION_MS where I_CONDITION_CD='000001'"
 
 		ODS = OraDataBase.DbCreateDynaset(txtSQL, 0)

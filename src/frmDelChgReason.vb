@@ -76,16 +76,11 @@ Public Class frmDelChgReason
 	''' </summary>
 	Private Function SetAtr_DelChgReason() As Object
 
-		Dim leng As Short
-		Dim lenb As Short
-		Dim X As Short
-		Dim i As Short
 		Dim stWORK As String
 		Dim ret As Short
 		Dim FontName As String
 		Dim FontSize As Short
 		Dim FontBold As Short
-		Dim FontItalic As Short
 		Dim FileName As String
 		
 		FileName = "DelChgReason.txt"
@@ -233,9 +228,6 @@ Public Class frmDelChgReason
 	
 		Dim I_LANGUAGE_CLS As String
 		Dim CharacterSet As String
-		Dim lenb As Short
-		Dim X As Short
-		Dim i As Short
 
 		' Any unlisted language uses the Japanese message rows ("00").
 		Select Case User_Lang
@@ -301,7 +293,6 @@ Public Class frmDelChgReason
 	Private Sub I_REASON_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles I_REASON.KeyDown
 		
 		Dim KeyCode As Short = e.KeyCode
-		Dim Shift As Short = e.KeyData \ &H10000
 		
 		Select Case KeyCode
 			Case System.Windows.Forms.Keys.F5
