@@ -58,7 +58,7 @@ Module FCMsgMS
 			System.Runtime.InteropServices.Marshal.ReleaseComObject(MsgmsDynaset)
 		End If
 		MsgmsDynaset = Nothing
-		MsgmsDynaset = SBFrmChgReason.OraDatabase.DbCreateDynaset(SBFrmChgReason.EmpQuery, 2) ' MSG_MS
+		MsgmsDynaset = SBFrmChgReason.OraDatabase.DbCreateDynaset(SBFrmChgReason.EmpQuery, SBFrmChgReason.ORADYN_NO_BLANKSTRIP) ' MSG_MS
 		
 		MsgmsDynaset.DbMoveFirst()
 		

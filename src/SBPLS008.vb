@@ -28,7 +28,7 @@ Module SBPLS008
 		' Quotes are doubled so the category code stays inside the SQL literal.
 		SBFrmChgReason.EmpQuery = "select * from T_DESC_MS where I_CLS_CD = '" & Replace(DFPLS008.PLS008_KubunNo_I, "'", "''") & "' order by I_CLS_CD, I_NAME_CD"
 		
-		SBFrmChgReason.MeisyomsDynaset = SBFrmChgReason.OraDatabase.DbCreateDynaset(SBFrmChgReason.EmpQuery, 2)
+		SBFrmChgReason.MeisyomsDynaset = SBFrmChgReason.OraDatabase.DbCreateDynaset(SBFrmChgReason.EmpQuery, SBFrmChgReason.ORADYN_NO_BLANKSTRIP)
 		
 		Sp_MeiSyoClmCnt = SBFrmChgReason.MeisyomsDynaset.Fields.Count
 		' Field objects are captured once. The loop relies on them reading the current row after
@@ -93,7 +93,7 @@ Err_PLS008_GetMeisyoms:
 		SBFrmChgReason.INV_FLG = Space(3)
 		SBFrmChgReason.EmpQuery = "select * from T_CLS_MS where I_CLS_CD = '" & Replace(DFPLS008.PLS008_KubunNo_I, "'", "''") & "'"
 		
-		SBFrmChgReason.KbnmsDynaset = SBFrmChgReason.OraDatabase.DbCreateDynaset(SBFrmChgReason.EmpQuery, 2)
+		SBFrmChgReason.KbnmsDynaset = SBFrmChgReason.OraDatabase.DbCreateDynaset(SBFrmChgReason.EmpQuery, SBFrmChgReason.ORADYN_NO_BLANKSTRIP)
 		
 		SBFrmChgReason.KbnmsDynaset.DbMoveFirst()
 		

@@ -193,7 +193,7 @@ Public Class UchkExt00
 		Dim ODS As Object
 		txtSQL = "select /*+FIRST_ROWS ORDERED */ ps.I_PERSON_DESC I_PERSON_DESC from t_id_ctrl_ms id,t_person_ms ps where id.I_PERSON_CD=ps.I_PERSON_CD and id.I_USER_ID='" & Replace(USERID, "'", "''") & "'"
 
-		ODS = OraDataBase.DbCreateDynaset(txtSQL, 0)
+		ODS = OraDataBase.DbCreateDynaset(txtSQL, SBFrmChgReason.ORADYN_DEFAULT)
 
 		ODS.DbMoveFirst()
 		If ODS.EOF = True Then
@@ -211,7 +211,7 @@ Public Class UchkExt00
 		Dim ODS As Object
 		txtSQL = "select I_TERM_NO from t_term_ms where I_LOGIN_ID='" & Replace(USERID, "'", "''") & "'"
 
-		ODS = OraDataBase.DbCreateDynaset(txtSQL, 0)
+		ODS = OraDataBase.DbCreateDynaset(txtSQL, SBFrmChgReason.ORADYN_DEFAULT)
 
 		ODS.DbMoveFirst()
 		If ODS.EOF = True Then
@@ -230,7 +230,7 @@ Public Class UchkExt00
 
 		txtSQL = "select to_char(sysdate,'YYYYMMDDHH24MISS') DATETIME from dual"
 
-		ODS = OraDataBase.DbCreateDynaset(txtSQL, 0)
+		ODS = OraDataBase.DbCreateDynaset(txtSQL, SBFrmChgReason.ORADYN_DEFAULT)
 
 		ODS.DbMoveFirst()
 		GetDBDateTime = ODS.Fields("DATETIME").Value
@@ -284,7 +284,7 @@ Public Class UchkExt00
 		Dim tmpLang As String
 		txtSQL = "select I_NAT_LANG_CLS from T_COMPANY_CONDITION_MS where I_CONDITION_CD='000001'"
 
-		ODS = OraDataBase.DbCreateDynaset(txtSQL, 0)
+		ODS = OraDataBase.DbCreateDynaset(txtSQL, SBFrmChgReason.ORADYN_DEFAULT)
 
 		ODS.DbMoveFirst()
 

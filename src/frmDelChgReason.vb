@@ -54,7 +54,7 @@ Public Class frmDelChgReason
 
 		Try
 			Query = "select I_DISP_LANG from T_ID_CTRL_MS where I_USER_ID = '" & Replace(UserID, "'", "''") & "'"
-			Pro4Dynaset = OraDatabase.DbCreateDynaset(Query, 0)
+			Pro4Dynaset = OraDatabase.DbCreateDynaset(Query, ORADYN_DEFAULT)
 			
 			Pro4Dynaset.DbMoveFirst()
 			If Pro4Dynaset.EOF = True Then
@@ -209,7 +209,7 @@ Public Class frmDelChgReason
 		Rtn = 0
 
 		Call GetMEISYOMS("632", Trim(I_REASON.Text), NameDesc, RC)
-		If RC <> 0 Then
+		If RC <> DB_NORMAL Then
 			Rtn = 1
 			D_REASON.Text = " "
 			FCMsgMS.Msg_Code = 1005
@@ -266,7 +266,7 @@ Public Class frmDelChgReason
 		
 		FCMsgMS.MsgmsDynaset = Nothing
 		
-		FCMsgMS.MsgmsDynaset = OraDatabase.DbCreateDynaset(EmpQuery, 2)
+		FCMsgMS.MsgmsDynaset = OraDatabase.DbCreateDynaset(EmpQuery, ORADYN_NO_BLANKSTRIP)
 		
 		FCMsgMS.MsgmsDynaset.DbMoveFirst()
 		
@@ -431,7 +431,7 @@ ErrTrap_Exit:
 		Query = Query & " where T_ID_CTRL_MS.I_PERSON_CD = T_PERSON_MS.I_PERSON_CD(+) "
 		Query = Query & " and I_USER_ID='" & Replace(UserID, "'", "''") & "'"
 		
-		varyobjectresult = OraDatabase.DbCreateDynaset(Query, 6)
+		varyobjectresult = OraDatabase.DbCreateDynaset(Query, ORADYN_NO_BLANKSTRIP + ORADYN_READONLY)
 		
 		varyobjectresult.DbMoveFirst()
 		If varyobjectresult.EOF = True Then
@@ -467,7 +467,7 @@ GetUserName_Err:
 		Query = Query & " from T_TERM_MS "
 		Query = Query & " where I_LOGIN_ID = '" & Replace(UserID, "'", "''") & "'"
 		
-		varyobjectresult = OraDatabase.DbCreateDynaset(Query, 6)
+		varyobjectresult = OraDatabase.DbCreateDynaset(Query, ORADYN_NO_BLANKSTRIP + ORADYN_READONLY)
 		
 		varyobjectresult.DbMoveFirst()
 		If varyobjectresult.EOF = True Then
