@@ -47,7 +47,7 @@ Friend Module CMSTAT
 		On Error GoTo Err_Renamed
 	    ' Only direct children of the form are visited. Disabling a GroupBox or TabControl also
 	    ' disables what it contains, and types not listed here stay enabled.
-	    For Each AControl In (Frm.Controls)
+	    For Each AControl In Frm.Controls
             Select Case True
                 Case TypeOf AControl Is System.Windows.Forms.TextBox
                     AControl.Enabled = False
@@ -434,11 +434,11 @@ Err_Renamed:
         ' The search and replacement strings are trimmed, so leading or trailing spaces in them
         ' are ignored.
         WkParaSch = Trim(ParaSch)
-        WkParaChg = (Trim(ParaChg))
+        WkParaChg = Trim(ParaChg)
 
         ParaStrlen = Len(ParaStrWk)
 
-        SchLen = Len(Trim(WkParaSch))
+        SchLen = Len(WkParaSch)
 
         If SchLen = 0 Then
             Exit Function

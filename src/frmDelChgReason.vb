@@ -402,7 +402,7 @@ ErrTrap_Exit:
 			Pto_insert = Pto_insert & "'" & Replace(I_REASON.Text, "'", "''") & "',"
 			' Blank or whitespace-only details are stored as one space, since Oracle reads '' as
 			' NULL.
-			Pto_insert = Pto_insert + ("'" & IIf(Trim(I_DETAIL.Text) = "", " ", Replace(I_DETAIL.Text, "'", "''")) & "',")
+			Pto_insert = Pto_insert & "'" & IIf(Trim(I_DETAIL.Text) = "", " ", Replace(I_DETAIL.Text, "'", "''")) & "',"
 
 			Pto_insert = Pto_insert & "' ',SYSDATE,SYSDATE)"
 			
