@@ -16,7 +16,7 @@ Module DFPLS008
     Public PLS008_KubunKana_O As String              ' 区分カナ
     Public PLS008_Select As String                  ' 選択区分
     ''' <summary>
-    ''' Holds text "0" or "1", not a number.
+    ''' Holds blanks, or "INV" when the division has no names.
     ''' </summary>
     Public PLS008_Invalid As String                 ' 無効区分(0:有効データ 1:無効データ)
 
