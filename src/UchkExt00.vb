@@ -320,8 +320,8 @@ Public Class UchkExt00
 		Dim I As Short
 		Dim FlgNext As Boolean
 		Dim flgQuote As Boolean
-		Dim Cmacro As VB6.FixedLengthString
-		Cmacro = New VB6.FixedLengthString(1)
+		Dim CurrentChar As VB6.FixedLengthString
+		CurrentChar = New VB6.FixedLengthString(1)
 		Dim blnSkipped As Boolean
 		'FieldCountの初期化
 		FieldCount = 0
@@ -331,52 +331,52 @@ Public Class UchkExt00
 		FlgNext = False
 		flgQuote = False
 		blnSkipped = False
-		Dim FildMax As Short
-		FildMax = Len(TextLine)
-		For I = 1 To FildMax
+		Dim LineLength As Short
+		LineLength = Len(TextLine)
+		For I = 1 To LineLength
 			'次の文字をチェック  トラブルを起こしている場合１文字先に
 			If blnSkipped Then
 				blnSkipped = False
 			Else
-				Cmacro.Value = Mid(TextLine, I, 1)
+				CurrentChar.Value = Mid(TextLine, I, 1)
 
 				If FlgNext = False Then
 					If I = 1 Then
 						FieldCount = FieldCount + 1
 						inputbuff(FieldCount) = ""
 					End If
-					If Cmacro.Value = DELIMITER Then
+					If CurrentChar.Value = DELIMITER Then
 						FieldCount = FieldCount + 1
 						inputbuff(FieldCount) = ""
 						FlgNext = True
 						flgQuote = False
-					ElseIf Cmacro.Value = """" Then
+					ElseIf CurrentChar.Value = """" Then
 						FlgNext = True
 						flgQuote = True
 					Else
-						inputbuff(FieldCount) = Cmacro.Value
+						inputbuff(FieldCount) = CurrentChar.Value
 						FlgNext = True
 						flgQuote = False
 					End If
 				Else
-					If Cmacro.Value = DELIMITER And flgQuote = True Then
-						inputbuff(FieldCount) = inputbuff(FieldCount) & Cmacro.Value
-					ElseIf Cmacro.Value = DELIMITER And flgQuote = False Then
+					If CurrentChar.Value = DELIMITER And flgQuote = True Then
+						inputbuff(FieldCount) = inputbuff(FieldCount) & CurrentChar.Value
+					ElseIf CurrentChar.Value = DELIMITER And flgQuote = False Then
 						FlgNext = True
 						FieldCount = FieldCount + 1
 						inputbuff(FieldCount) = ""
-					ElseIf Cmacro.Value = """" And flgQuote = False Then
+					ElseIf CurrentChar.Value = """" And flgQuote = False Then
 						' A quote inside an unquoted field that already has text is dropped.
 						If Len(inputbuff(FieldCount)) > 0 Then
 						Else
 							flgQuote = True
 						End If
-					ElseIf Cmacro.Value = """" And flgQuote = True Then
+					ElseIf CurrentChar.Value = """" And flgQuote = True Then
 						If I < Len(TextLine) Then
 							' A doubled quote inside a quoted field adds one quote and skips the
 							' second character.
 							If Mid(TextLine, I + 1, 1) = """" Then
-								inputbuff(FieldCount) = inputbuff(FieldCount) & Cmacro.Value
+								inputbuff(FieldCount) = inputbuff(FieldCount) & CurrentChar.Value
 								blnSkipped = True
 							Else
 								' A closing quote ends quoted mode; a following delimiter then
@@ -385,7 +385,7 @@ Public Class UchkExt00
 							End If
 						End If
 					Else
-						inputbuff(FieldCount) = inputbuff(FieldCount) & Cmacro.Value
+						inputbuff(FieldCount) = inputbuff(FieldCount) & CurrentChar.Value
 					End If
 				End If
 			End If
